@@ -29,10 +29,13 @@ Module GSTR7Imp
             MsgBox(Err.Description, MsgBoxStyle.Information)
         End Try
         '--------------------------------------------------------------------
-        xPrgBar.Value = 0
-        xPrgBar.Step = 1
-        xPrgBar.Visible = True
-        xLblCnt.Visible = True
+        Try
+            xPrgBar.Value = 0
+            xPrgBar.Step = 1
+            xPrgBar.Visible = True
+            xLblCnt.Visible = True
+        Catch
+        End Try
         '---------------------------------------------------
         Try
             FDet = MyJson.parseValue(FData, 0)
@@ -45,16 +48,22 @@ Module GSTR7Imp
                 cArr = CType(FDet("data")("tds"), ArrayList)
                 If IsNothing(cArr) = False Then
 
-                    xPrgBar.Maximum = cArr.Count
-                    xPrgBar.Visible = True
-                    xPrgLbl.Visible = True
+                    Try
+                        xPrgBar.Maximum = cArr.Count
+                        xPrgBar.Visible = True
+                        xPrgLbl.Visible = True
+                    Catch
+                    End Try
                     '---------------------------------------------
                     If xDelFlag = True Then
                         myGTOOL.MDBTool.DBQuery(StructM.Con, "DELETE FROM TDSMASTER WHERE CMONTH=" & CMonth, False)
                     End If
                     '---------------------------------------------
-                    xLblCnt.Text = ""
-                    xLblCnt.Update()
+                    Try
+                        xLblCnt.Text = ""
+                        xLblCnt.Update()
+                    Catch
+                    End Try
                     For i As Integer = 0 To cArr.Count - 1
                         System.Windows.Forms.Application.DoEvents()
                         Try
@@ -96,6 +105,7 @@ Module GSTR7Imp
                                 '------------------------------------------------------------------
                                 SaveCtr += 1
                             Catch
+                                MsgBox(Err.Description, MsgBoxStyle.Information)
                             End Try
                         Catch ex As Exception
                             MsgBox(Err.Description, MsgBoxStyle.Information)
@@ -173,6 +183,8 @@ Module GSTR7Imp
                         Call myGTOOL.MDBTool.DBQuery(StructM.Con, "UPDATE GRETURN SET GRETSTATUS7='Pending',ARN7='' WHERE TABID=" & PTabId, False)
                     End If
                 Catch
+                    MsgBox(Err.Description, MsgBoxStyle.Information)
+                    Exit Sub
                 End Try
             Catch
             End Try
@@ -211,15 +223,15 @@ Module GSTR7Imp
             FDet = MyJson.parseValue(CData, 0)
         Catch
         End Try
-        '---------------------------------------------------
-        If xDelFlag = True Then
-            myGTOOL.MDBTool.DBQuery(StructM.Con, "DELETE FROM ONLINEMAST WHERE LEDGERFLAG=" & GSTR7SUMMARY & " AND CMONTH=" & CMonth, False)
-        End If
         '---------------------------------------------
         If IsNothing(FDet) = False Then
             If FDet("status") = 0 Then Exit Function
         Else
             Exit Function
+        End If
+        '---------------------------------------------------
+        If xDelFlag = True Then
+            myGTOOL.MDBTool.DBQuery(StructM.Con, "DELETE FROM ONLINEMAST WHERE LEDGERFLAG=" & GSTR7SUMMARY & " AND CMONTH=" & CMonth, False)
         End If
         '-----------------------------------------------
         Try

@@ -7,8 +7,7 @@ Module IMSImport
     Private ReadOnly IMS_AFT_CHANGE = "CHG"
     Private ReadOnly IMS_ALL = "ALL"
     ''' <summary>
-    ''' Returns False only when the input check below fails. After any other error the message is
-    ''' shown and True is still returned.
+    ''' Returns False when the input check below fails, or after an error, whose message is shown.
     ''' </summary>
     Public Function ImportIMSJson(SumrJsonStr As String, B2BJsonStr As String, B2BAJsonStr As String, CNJsonStr As String, CNAJsonStr As String, DNJsonStr As String, DNAJsonStr As String, ECOMJsonStr As String, ECOMAJsonStr As String) As Boolean
         Dim NewId As Integer = 0
@@ -22,6 +21,9 @@ Module IMSImport
                 ' The parts are not zero-padded, so 9:05:03 is written as "9:5:3".
                 Dim UpdtNowTime As String = Now.Hour.ToString & ":" & Now.Minute.ToString & ":" & Now.Second.ToString
 
+                Dim json As JObject = JObject.Parse(SumrJsonStr)
+                Dim IMSObj As JObject = json("data")("all_oth")
+
                 'First delete the existing records from IMSSUM table.
                 MDBTool.DBQuery(StructM.Con, "DELETE * FROM IMSSUM WHERE IMSFLAG='" & IMS_ON_SITE & "'", False)
 
@@ -30,11 +32,9 @@ Module IMSImport
                 'earlier IMS files imports
                 MDBTool.DBQuery(StructM.Con, "UPDATE IMSDET SET IMSFLAG=''", False)
 
-                Dim json As JObject = JObject.Parse(SumrJsonStr)
-                ' If "data" or a count field is missing, the error is swallowed here. Categories
-                ' already written stay, and the rest are skipped.
+                ' If a count field is missing, the error is shown here. Categories already written
+                ' stay, and the rest are skipped.
                 Try
-                    Dim IMSObj As JObject = json("data")("all_oth")
                     If Not IsNothing(IMSObj) Then
                         ' HeadStr and HeadType are matched by index, so they must keep the same
                         ' length and order.
@@ -88,7 +88,8 @@ Module IMSImport
                     End If
 
                 Catch ex As Exception
-
+                    MsgBox(Err.Description)
+                    Return False
                 End Try
             Else
                 Return False
@@ -96,6 +97,7 @@ Module IMSImport
 
         Catch ex As Exception
             MsgBox(Err.Description)
+            Return False
         End Try
         Return True
     End Function
@@ -110,80 +112,83 @@ Module IMSImport
 
                 Dim TabId As Integer = 0
                 If IsNothing(IMSObj) = False Then
-                    ' An exception on any record ends this category silently. Earlier records stay
-                    ' saved, and the caller moves on to the next category.
+                    ' An exception on a record is shown, and the next record is taken.
                     For I As Integer = 0 To IMSObj.Count - 1
-                        ' Single quotes are doubled so that the text can sit inside SQL string
-                        ' literals.
-                        Dim PGSTIN As String = IMSObj(I)("stin").ToString.Replace("'", "''")
-                        Dim PNAME As String = IMSObj(I)("tradenm").ToString.Replace("'", "''")
-                        Dim ACTBLOCK As String = IMSObj(I)("ispendactblocked").ToString.Replace("'", "''")
-                        Dim RPERIOD As String = IMSObj(I)("rtnprd").ToString.Replace("'", "''")
-                        Dim SRCFORM As String = IMSObj(I)("srcform").ToString.Replace("'", "''")
-                        Dim INUM As String
-                        Dim IDATE As String
-                        ' Notes carry their number and date in nt_num and nt_dt, while invoices
-                        ' use inum and idt.
-                        If HeadType = "b2bdn" Or HeadType = "b2bcn" Or HeadType = "b2bdna" Or HeadType = "b2bcna" Then
-                            INUM = IMSObj(I)("nt_num").ToString.Replace("'", "''")
-                            IDATE = IMSObj(I)("nt_dt").ToString.Replace("'", "''")
-                        Else
-                            INUM = IMSObj(I)("inum").ToString.Replace("'", "''")
-                            IDATE = IMSObj(I)("idt").ToString.Replace("'", "''")
-                        End If
-
-                        Dim INVTYPE As String = IMSObj(I)("inv_typ").ToString.Replace("'", "''")
-                        Dim POSCD As String = IMSObj(I)("pos").ToString.Replace("'", "''")
-                        Dim FILESTATUS As String = IMSObj(I)("srcfilstatus").ToString.Replace("'", "''")
-                        Dim IVAL As Double = Val(IMSObj(I)("val").ToString)
-                        Dim TXVAL As Double = Val(IMSObj(I)("txval").ToString)
-                        Dim IAMT As Double = Val(IMSObj(I)("iamt").ToString)
-                        Dim CAMT As Double = Val(IMSObj(I)("camt").ToString)
-                        Dim SAMT As Double = Val(IMSObj(I)("samt").ToString)
-                        Dim CSAMT As Double = Val(IMSObj(I)("cess").ToString)
-                        Dim IACTION As String = IMSObj(I)("action").ToString.Replace("'", "''")
-                        Dim HASH As String = IMSObj(I)("hash").ToString.Replace("'", "''")
-
-                        Dim OINUM As String = Nothing
-                        Dim OIDATE As String = Nothing
-                        ' For other types OINUM and OIDATE stay Nothing, which concatenates as
-                        ' empty text. Those rows have their original number and date cleared.
-                        If HeadType = "b2bdna" Or HeadType = "b2bcna" Then
-                            OINUM = IMSObj(I)("ont_num").ToString.Replace("'", "''")
-                            OIDATE = IMSObj(I)("ont_dt").ToString.Replace("'", "''")
-                        Else
-                            If HeadType = "b2ba" Or HeadType = "ecoma" Then 'amendments
-                                OINUM = IMSObj(I)("oinum").ToString.Replace("'", "''")
-                                OIDATE = IMSObj(I)("oidt").ToString.Replace("'", "''")
+                        Try
+                            ' Single quotes are doubled so that the text can sit inside SQL string
+                            ' literals.
+                            Dim PGSTIN As String = IMSObj(I)("stin").ToString.Replace("'", "''")
+                            Dim PNAME As String = IMSObj(I)("tradenm").ToString.Replace("'", "''")
+                            Dim ACTBLOCK As String = IMSObj(I)("ispendactblocked").ToString.Replace("'", "''")
+                            Dim RPERIOD As String = IMSObj(I)("rtnprd").ToString.Replace("'", "''")
+                            Dim SRCFORM As String = IMSObj(I)("srcform").ToString.Replace("'", "''")
+                            Dim INUM As String
+                            Dim IDATE As String
+                            ' Notes carry their number and date in nt_num and nt_dt, while invoices
+                            ' use inum and idt.
+                            If HeadType = "b2bdn" Or HeadType = "b2bcn" Or HeadType = "b2bdna" Or HeadType = "b2bcna" Then
+                                INUM = IMSObj(I)("nt_num").ToString.Replace("'", "''")
+                                IDATE = IMSObj(I)("nt_dt").ToString.Replace("'", "''")
+                            Else
+                                INUM = IMSObj(I)("inum").ToString.Replace("'", "''")
+                                IDATE = IMSObj(I)("idt").ToString.Replace("'", "''")
                             End If
-                        End If
 
-                        ' HEADTYPE, supplier and document number identify a row. A result of 0 is
-                        ' taken as no match, and a match is updated instead of duplicated.
-                        TabId = MDBTool.GetValue(StructM.Con, "SELECT TABID FROM IMSDET WHERE HEADTYPE='" & HeadType & "' AND PGSTIN='" & PGSTIN & "' AND INUM='" & INUM & "'", True)
-                        If TabId = 0 Then
-                            TabId = MDBTool.GetNextId(StructM.Con, "IMSDET", "TabId")
-                            MDBTool.DBQuery(StructM.Con, "INSERT INTO IMSDET (TabId,MASTID,HEADTYPE,IMSFLAG,T1) VALUES(" & TabId & "," & MTabId & ",'" & HeadType & "','" & IMS_ON_SITE & "','" & IACTION & "')", True)
-                        End If
+                            Dim INVTYPE As String = IMSObj(I)("inv_typ").ToString.Replace("'", "''")
+                            Dim POSCD As String = IMSObj(I)("pos").ToString.Replace("'", "''")
+                            Dim FILESTATUS As String = IMSObj(I)("srcfilstatus").ToString.Replace("'", "''")
+                            Dim IVAL As Double = Val(IMSObj(I)("val").ToString)
+                            Dim TXVAL As Double = Val(IMSObj(I)("txval").ToString)
+                            Dim IAMT As Double = Val(IMSObj(I)("iamt").ToString)
+                            Dim CAMT As Double = Val(IMSObj(I)("camt").ToString)
+                            Dim SAMT As Double = Val(IMSObj(I)("samt").ToString)
+                            Dim CSAMT As Double = Val(IMSObj(I)("cess").ToString)
+                            Dim IACTION As String = IMSObj(I)("action").ToString.Replace("'", "''")
+                            Dim HASH As String = IMSObj(I)("hash").ToString.Replace("'", "''")
 
-                        Dim IDATEI As String = DateTool.SetDateInSaveFormat(IDATE)
-                        MDBTool.DBQuery(StructM.Con, "UPDATE IMSDET SET UPDTDATE='" & UpdtIMSSUM & "',IHASH='" & HASH & "',INVDATE='" & IDATEI & "',IMSFLAG='" & IMS_ON_SITE & "' WHERE TABID=" & TabId, False)
-                        MDBTool.DBQuery(StructM.Con, "UPDATE IMSDET SET PGSTIN='" & PGSTIN & "',PNAME='" & PNAME & "',ACTBLOCK='" & ACTBLOCK & "'," &
-                                 "RPERIOD='" & RPERIOD & "',SRCFORM='" & SRCFORM & "',INUM='" & INUM & "',IDATE='" & IDATE &
-                                 "',INVTYPE='" & INVTYPE &
-                                 "',POSCD='" & POSCD & "',POS='" & GetStateName(POSCD) & "',FILESTATUS='" & FILESTATUS & "',IVAL=" & IVAL & ",TXVAL=" & TXVAL & "," &
-                                 "IAMT=" & IAMT & ",CAMT=" & CAMT & ",SAMT=" & SAMT & ",CSAMT=" & CSAMT & ",IACTION='" & IACTION & "'" &
-                                 " WHERE TABID=" & TabId, False)
-                        ' T1 keeps the action seen when the row was first imported, while IACTION
-                        ' always holds the latest one.
-                        MDBTool.DBQuery(StructM.Con, "UPDATE IMSDET SET T1='" & IACTION & "' WHERE (isnull(T1) OR T1='') AND TABID=" & TabId, False)
+                            Dim OINUM As String = Nothing
+                            Dim OIDATE As String = Nothing
+                            ' For other types OINUM and OIDATE stay Nothing, which concatenates as
+                            ' empty text. Those rows have their original number and date cleared.
+                            If HeadType = "b2bdna" Or HeadType = "b2bcna" Then
+                                OINUM = IMSObj(I)("ont_num").ToString.Replace("'", "''")
+                                OIDATE = IMSObj(I)("ont_dt").ToString.Replace("'", "''")
+                            Else
+                                If HeadType = "b2ba" Or HeadType = "ecoma" Then 'amendments
+                                    OINUM = IMSObj(I)("oinum").ToString.Replace("'", "''")
+                                    OIDATE = IMSObj(I)("oidt").ToString.Replace("'", "''")
+                                End If
+                            End If
 
-                        MDBTool.DBQuery(StructM.Con, "UPDATE IMSDET SET OINUM='" & OINUM & "',OIDATE='" & OIDATE & "' WHERE TABID=" & TabId, False)
+                            ' HEADTYPE, supplier and document number identify a row. A result of 0 is
+                            ' taken as no match, and a match is updated instead of duplicated.
+                            TabId = MDBTool.GetValue(StructM.Con, "SELECT TABID FROM IMSDET WHERE HEADTYPE='" & HeadType & "' AND PGSTIN='" & PGSTIN & "' AND INUM='" & INUM & "'", True)
+                            If TabId = 0 Then
+                                TabId = MDBTool.GetNextId(StructM.Con, "IMSDET", "TabId")
+                                MDBTool.DBQuery(StructM.Con, "INSERT INTO IMSDET (TabId,MASTID,HEADTYPE,IMSFLAG,T1) VALUES(" & TabId & "," & MTabId & ",'" & HeadType & "','" & IMS_ON_SITE & "','" & IACTION & "')", True)
+                            End If
+
+                            Dim IDATEI As String = DateTool.SetDateInSaveFormat(IDATE)
+                            MDBTool.DBQuery(StructM.Con, "UPDATE IMSDET SET UPDTDATE='" & UpdtIMSSUM & "',IHASH='" & HASH & "',INVDATE='" & IDATEI & "',IMSFLAG='" & IMS_ON_SITE & "' WHERE TABID=" & TabId, False)
+                            MDBTool.DBQuery(StructM.Con, "UPDATE IMSDET SET PGSTIN='" & PGSTIN & "',PNAME='" & PNAME & "',ACTBLOCK='" & ACTBLOCK & "'," &
+                                     "RPERIOD='" & RPERIOD & "',SRCFORM='" & SRCFORM & "',INUM='" & INUM & "',IDATE='" & IDATE &
+                                     "',INVTYPE='" & INVTYPE &
+                                     "',POSCD='" & POSCD & "',POS='" & GetStateName(POSCD) & "',FILESTATUS='" & FILESTATUS & "',IVAL=" & IVAL & ",TXVAL=" & TXVAL & "," &
+                                     "IAMT=" & IAMT & ",CAMT=" & CAMT & ",SAMT=" & SAMT & ",CSAMT=" & CSAMT & ",IACTION='" & IACTION & "'" &
+                                     " WHERE TABID=" & TabId, False)
+                            ' T1 keeps the action seen when the row was first imported, while IACTION
+                            ' always holds the latest one.
+                            MDBTool.DBQuery(StructM.Con, "UPDATE IMSDET SET T1='" & IACTION & "' WHERE (isnull(T1) OR T1='') AND TABID=" & TabId, False)
+
+                            MDBTool.DBQuery(StructM.Con, "UPDATE IMSDET SET OINUM='" & OINUM & "',OIDATE='" & OIDATE & "' WHERE TABID=" & TabId, False)
+                        Catch ex As Exception
+                            MsgBox(Err.Description)
+                        End Try
                     Next
                 End If
             End If
         Catch ex As Exception
-
+            MsgBox(Err.Description)
         End Try
     End Sub
 End Module

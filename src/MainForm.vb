@@ -23,7 +23,7 @@ Public Class MainForm
         If ImportIMSJson(Texts(0), Texts(1), Texts(2), Texts(3), Texts(4), Texts(5), Texts(6), Texts(7), Texts(8)) Then
             xPrgLbl.Text = "IMS : Data imported successfully ..."
         Else
-            MsgBox("IMS summary.json and at least one of b2b.json, b2bcn.json and b2bdn.json are needed !", MsgBoxStyle.Information)
+            MsgBox("IMS import not completed ! It needs summary.json and at least one of b2b.json, b2bcn.json and b2bdn.json.", MsgBoxStyle.Information)
         End If
     End Sub
 End Class

@@ -48,6 +48,8 @@ Public Class ImportTests
         Assert.Equal("January|2024|I|27AAACA1234A1Z5|Alpha Traders|Maharashtra|27|100000|2000|0|0|0", Value("SELECT CONCAT_WS('|',CMONTHSTR,CYEAR,SUPPLYTYPE,PGSTIN,PNAME,PSTATE,PSTATECODE,NETVAL,TIGST,TCGST,TSGST,ISAMEND) FROM TDSMASTER WHERE TABID=1"))
         Assert.Equal("S|07BBBCB5678B1Z2|Beta's Works|Delhi|7|50000.5|0|500.13|500.13", Value("SELECT CONCAT_WS('|',SUPPLYTYPE,PGSTIN,PNAME,PSTATE,PSTATECODE,NETVAL,TIGST,TCGST,TSGST) FROM TDSMASTER WHERE TABID=2"))
         Assert.Equal("2", Value("SELECT COUNT(*) FROM TDSMASTER T JOIN PARTYMASTER P ON P.TABID=T.PARTYID AND P.GSTIN=T.PGSTIN AND P.PTYPE='SUPPLIER'"))
+        ' Without the optional progress bars and labels.
+        Assert.Equal(2, SaveGSTR7_TDS(IO.Path.Combine(Data, "gstr7_tds.json"), 2, "2024"))
     End Sub
 
     <Fact>
@@ -85,12 +87,12 @@ Public Class ImportTests
         Assert.Equal("1|11|TDS Summary|January|2000|500.13|150000.5|2|100|5000|1|Alpha Dept|AA270124000002Y|20240210", Value("SELECT CONCAT_WS('|',ASSID,LEDGERFLAG,DESCR,CMONTHSTR,IGST,SGST,CESS,IGSTC,IGSTA,CESSA,TOTALA,CDTYPE,REFNO,REPORTDATE) FROM ONLINEMAST WHERE TABID=1"))
         Assert.Equal("Tax payable|2100|2100|500|1|501|0|20240210", Value("SELECT CONCAT_WS('|',DESCR,IGST,TOTALCP,IGSTBAL,CGSTBAL,LIABPAIDPRC,IGSTA,DEPOSITDATE) FROM ONLINEMAST WHERE TABID=2"))
         Assert.Equal("Tax Paid by Cash|0|500|1|501|11-02-2024|20240211", Value("SELECT CONCAT_WS('|',DESCR,IGST,IGSTA,CGSTA,TOTALA,DEPOSITDATESTR,DEPOSITDATE) FROM ONLINEMAST WHERE TABID=3"))
-        ' A summary whose status is 0 deletes the month's rows and saves none.
+        ' A summary whose status is 0 saves none and keeps the month's rows.
         Dim NoData As String = IO.Path.GetTempFileName()
         IO.File.WriteAllText(NoData, IO.File.ReadAllText(IO.Path.Combine(Data, "gstr7_summary.json")).Replace("""status"":1", """status"":0"))
         Run(Form.BtnSummary, NoData)
         Assert.Contains(": 0 Number of Summary", Form.xPrgLbl.Text)
-        Assert.Equal("0", Value("SELECT COUNT(*) FROM ONLINEMAST"))
+        Assert.Equal("3", Value("SELECT COUNT(*) FROM ONLINEMAST"))
     End Sub
 
     <Fact>
@@ -114,12 +116,18 @@ Public Class ImportTests
     End Sub
 
     <Fact>
-    Public Sub IMS_NeedsTheSummaryAndAnInvoiceOrNoteFile()
+    Public Sub IMS_RefusesIncompleteFilesAndSkipsABadRecord()
         Run(Form.BtnIMS, "ims")
         Dim Text As String = IO.File.ReadAllText(IO.Path.Combine(Data, "ims", "b2b.json"))
         Dim Summary As String = IO.File.ReadAllText(IO.Path.Combine(Data, "ims", "summary.json"))
         Assert.False(ImportIMSJson("", Text, Text, Text, Text, Text, Text, Text, Text))
         Assert.False(ImportIMSJson(Summary, "", Text, "", Text, "", Text, Text, Text))
+        ' A summary without its data is refused before the last import is touched.
+        Assert.False(ImportIMSJson("{}", Text, "", "", "", "", "", "", ""))
         Assert.Equal("2|IMS,IMS", Value("SELECT CONCAT_WS('|',(SELECT COUNT(*) FROM IMSSUM),(SELECT GROUP_CONCAT(IMSFLAG) FROM IMSDET))"))
+        Assert.False(ImportIMSJson("{""data"":{""all_oth"":{""b2b"":{}}}}", Text, "", "", "", "", "", "", ""))
+        ' A record that lacks its fields is skipped, and the next one is saved.
+        Assert.True(ImportIMSJson(Summary, Text.Replace("[{", "[{},{").Replace("INV-1", "INV-2"), "", "", "", "", "", "", ""))
+        Assert.Equal("INV-2", Value("SELECT INUM FROM IMSDET WHERE TABID=3"))
     End Sub
 End Class
