@@ -137,7 +137,7 @@ Module GSTR7Imp
         Return SaveCtr
     End Function
     '===========================================
-    Public Sub SaveGST7_Status(ByVal RptLogFile As String, ByVal CurMonth As Integer, Optional xDelFlag As Boolean = True, Optional ByRef xPrgLbl As System.Windows.Forms.Label = Nothing)
+    Public Sub SaveGSTR7_Status(ByVal RptLogFile As String, ByVal CurMonth As Integer, Optional xDelFlag As Boolean = True, Optional ByRef xPrgLbl As System.Windows.Forms.Label = Nothing)
         Dim CRETYPE As Integer = 0
         Dim TabId As Integer = 0
         Dim StDet As Hashtable = Nothing

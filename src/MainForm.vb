@@ -9,7 +9,7 @@ Public Class MainForm
     End Sub
 
     Private Sub BtnStatus_Click(sender As Object, e As EventArgs) Handles BtnStatus.Click
-        SaveGST7_Status(TxtPath.Text, NumMonth.Value, xDelFlag.Checked, xPrgLbl)
+        SaveGSTR7_Status(TxtPath.Text, NumMonth.Value, xDelFlag.Checked, xPrgLbl)
     End Sub
 
     ''' <summary>The path is a folder of the IMS files; a file that isn't there passes "".</summary>

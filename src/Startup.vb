@@ -5,7 +5,7 @@ Module Startup
     Public Structure DBStruct
         Public Con As MySqlConnection
     End Structure
-    ''' <summary>The master database, and the year database that SaveGST7_Status writes too.</summary>
+    ''' <summary>The master database, and the year database that SaveGSTR7_Status writes too.</summary>
     Public StructM, StructY As DBStruct
     ''' <summary>The current assessee's ASSMASTER.TABID and ASSTYPE.</summary>
     Public AssId, AssTypeFlag As Integer
