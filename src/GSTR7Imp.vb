@@ -14,7 +14,6 @@ Module GSTR7Imp
         Dim TabId As Integer = 0
         Dim CDet As Hashtable = Nothing
         Dim CPartyDet() As String = Nothing
-        Dim GSTR7EntryFile As String = ""
         Dim FDet As Hashtable = Nothing
         Dim FData As String = ""
         '---------------------------------------------------
