@@ -102,9 +102,9 @@ Module IMSImport
         Return True
     End Function
     ''' <summary>
-    ''' UpdtIMSSUM holds the date only. Unlike IMSSUM, detail rows get no time part.
+    ''' UpdtNow holds the date only. Unlike IMSSUM, detail rows get no time part.
     ''' </summary>
-    Private Sub IMS_JSONStrImp(JSONStr As String, HeadType As String, MTabId As Integer, UpdtIMSSUM As String)
+    Private Sub IMS_JSONStrImp(JSONStr As String, HeadType As String, MTabId As Integer, UpdtNow As String)
         Try
             If JSONStr.Trim <> "" Then
                 Dim json As JObject = JObject.Parse(JSONStr)
@@ -169,7 +169,7 @@ Module IMSImport
                             End If
 
                             Dim IDATEI As String = DateTool.SetDateInSaveFormat(IDATE)
-                            MDBTool.DBQuery(StructM.Con, "UPDATE IMSDET SET UPDTDATE='" & UpdtIMSSUM & "',IHASH='" & HASH & "',INVDATE='" & IDATEI & "',IMSFLAG='" & IMS_ON_SITE & "' WHERE TABID=" & TabId, False)
+                            MDBTool.DBQuery(StructM.Con, "UPDATE IMSDET SET UPDTDATE='" & UpdtNow & "',IHASH='" & HASH & "',INVDATE='" & IDATEI & "',IMSFLAG='" & IMS_ON_SITE & "' WHERE TABID=" & TabId, False)
                             MDBTool.DBQuery(StructM.Con, "UPDATE IMSDET SET PGSTIN='" & PGSTIN & "',PNAME='" & PNAME & "',ACTBLOCK='" & ACTBLOCK & "'," &
                                      "RPERIOD='" & RPERIOD & "',SRCFORM='" & SRCFORM & "',INUM='" & INUM & "',IDATE='" & IDATE &
                                      "',INVTYPE='" & INVTYPE &
