@@ -11,7 +11,6 @@ Module IMSImport
     ''' </summary>
     Public Function ImportIMSJson(SumrJsonStr As String, B2BJsonStr As String, B2BAJsonStr As String, CNJsonStr As String, CNAJsonStr As String, DNJsonStr As String, DNAJsonStr As String, ECOMJsonStr As String, ECOMAJsonStr As String) As Boolean
         Dim NewId As Integer = 0
-        Dim MTabId As Integer = 0
         Try
             ' Needs a summary and at least one of the invoice, credit note or debit note files.
             ' Amendment or e-commerce files alone do not qualify, and nothing is changed in the
